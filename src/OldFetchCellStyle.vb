@@ -1,0 +1,5 @@
+''' <summary>
+''' Declares no members, so it has no state or behaviour.
+''' </summary>
+Friend Class OldFetchCellStyle
+End Class

@@ -1,0 +1,411 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports System.Data.OleDb
+Imports System.Text
+
+Public Module modSystem
+
+    Declare Auto Function GetPrivateProfileString Lib "kernel32" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As UInteger, ByVal lpFileName As String) As UInteger
+    Declare Function GetPrivateProfileInt Lib "kernel32" Alias "GetPrivateProfileIntA" (ByVal IpApplicationName As String, ByVal IpKeyName As String, ByVal IpDefault As Integer, ByVal IpFileName As String) As Integer
+
+    Declare Function SendMessagebyString Lib "user32" Alias "SendMessageA" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
+
+    Public strAppTitle As String
+    Public strAppVer As String
+
+    '定数宣言
+    Public Const LB_FINDSTRING As Short = 399
+    Public Const LB_FINDSTRINGEXACT As Short = 418
+    Public Const CB_FINDSTRING As Short = 332
+    Public Const CB_FINDSTRINGEXACT As Short = 344
+
+    Public Sub MDBcheck()
+
+        'SaraBackUpData をコピー
+        'Atena
+        If File.Exists("C:\SARA2004\Atena.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\Atena.mdb", "C:\SARA2004\Atena.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("Atena.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Chizu
+        If File.Exists("C:\SARA2004\chizu.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\chizu.mdb", "C:\SARA2004\chizu.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("chizu.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Genzai2004
+        If File.Exists("C:\SARA2004\Genzai2004.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\Genzai2004.mdb", "C:\SARA2004\Genzai2004.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("Genzai2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Houdic2004
+        If File.Exists("C:\SARA2004\houdic2004.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\houdic2004.mdb", "C:\SARA2004\houdic2004.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("houdic2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'IE
+        If File.Exists("C:\SARA2004\IE.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\IE.mdb", "C:\SARA2004\IE.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("IE.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Mirai
+        If File.Exists("C:\SARA2004\Mirai.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\Mirai.mdb", "C:\SARA2004\Mirai.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("Mirai.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Sara2004
+        If File.Exists("C:\SARA2004\SARA2004.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\SARA2004.mdb", "C:\SARA2004\SARA2004.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("SARA2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'SaraKeiri
+        If File.Exists("C:\SARA2004\SARAKEIRI.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\SARAKEIRI.mdb", "C:\SARA2004\SARAKEIRI.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("SARAKEIRI.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'SaraKeiriA
+        If File.Exists("C:\SARA2004\SaraKeiriA.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\SaraKeiriA.mdb", "C:\SARA2004\SaraKeiriA.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("SaraKeiriA.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'SaraKeiriB
+        If File.Exists("C:\SARA2004\SaraKeiriB.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\SaraKeiriB.mdb", "C:\SARA2004\SaraKeiriB.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("SaraKeiriB.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Sqldata
+        If File.Exists("C:\SARA2004\Sqldata.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\Sqldata.mdb", "C:\SARA2004\Sqldata.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("Sqldata.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Zaisan
+        If File.Exists("C:\SARA2004\Zaisan.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\Zaisan.mdb", "C:\SARA2004\Zaisan.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("Zaisan.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'Sara
+        If File.Exists("C:\SARA2004\sara.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\sara.mdb", "C:\SARA2004\sara.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("sara.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+        'csv
+        If File.Exists("C:\SARA2004\csv.mdb") = False Then
+            Try
+                File.Copy("C:\SARA2004\SaraBackUpData\csv.mdb", "C:\SARA2004\csv.mdb", True)
+            Catch ex As Exception
+                MessageBox.Show("csv.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End
+            End Try
+        End If
+
+
+    End Sub
+    Public Sub Main()
+        'アプリケーションの開放に必要なものを確認
+        Call INIFileRead()
+
+        '起動ウィンドウ
+        Dim frm As Object = New Form1
+        Application.Run(frm)
+
+    End Sub
+
+    Public Function INIFileRead()
+
+        Dim lngI As Long
+        Dim strI As String
+        Dim i As Integer
+        Dim strJPTel As String
+        Dim strJPFax As String
+
+        Try
+            objOleDbconnection = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source = " & IniSara_InitialValues("SaraFileName") & ";")
+            Dim objOleDbCommand As New System.Data.OleDb.OleDbCommand("SELECT * FROM MasterUserEntry", objOleDbconnection)
+            Dim objOleDbDataAdapter As New System.Data.OleDb.OleDbDataAdapter
+            Dim objDataSet As New System.Data.DataSet
+            objOleDbDataAdapter.SelectCommand = objOleDbCommand
+            objOleDbDataAdapter.Fill(objDataSet, "MasterUserEntry")
+            If System.IO.Directory.Exists(GetAppPath() & "\bin\Reports\") = False Then
+                MkDir(GetAppPath() & "\bin\Reports\")
+            End If
+            objDataSet.WriteXml(GetAppPath() & "\bin\Reports\UserList.xml", System.Data.XmlWriteMode.WriteSchema)
+
+            TeraPost = objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("PostalCode").ToString
+            TeraAddress = StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Address1").ToString, VbStrConv.Wide, 0)
+            Sangou = objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("MountainTitle").ToString
+            CultShuuha = objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Sect").ToString
+
+
+            TeraTel = StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel1").ToString, VbStrConv.Wide, 0) & "│" & StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel2").ToString, VbStrConv.Wide, 0) & "│" & StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel3").ToString, VbStrConv.Wide, 0)
+            TeraFax = StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax1").ToString, VbStrConv.Wide, 0) & "│" & StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax2").ToString, VbStrConv.Wide, 0) & "│" & StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax3").ToString, VbStrConv.Wide, 0)
+            SakuJyuushoku = objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("BuddhistTemple").ToString
+
+
+            For i = 1 To Len(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel1").ToString)
+                strJPTel = strJPTel & Mid("〇一二三四五六七八九", CInt(Mid(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel1").ToString, i, 1)) + 1, 1)
+            Next
+            strJPTel = strJPTel & "│"
+            For i = 1 To Len(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel2").ToString)
+                strJPTel = strJPTel & Mid("〇一二三四五六七八九", CInt(Mid(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel2").ToString, i, 1)) + 1, 1)
+            Next
+            strJPTel = strJPTel & "│"
+            For i = 1 To Len(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel3").ToString)
+                strJPTel = strJPTel & Mid("〇一二三四五六七八九", CInt(Mid(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Tel3").ToString, i, 1)) + 1, 1)
+            Next
+            JPTeraTel = strJPTel
+
+            For i = 1 To Len(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax1").ToString)
+                strJPFax = strJPFax & Mid("〇一二三四五六七八九", CInt(Mid(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax1").ToString, i, 1)) + 1, 1)
+            Next
+            strJPFax = strJPFax & "│"
+            For i = 1 To Len(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax2").ToString)
+                strJPFax = strJPFax & Mid("〇一二三四五六七八九", CInt(Mid(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax2").ToString, i, 1)) + 1, 1)
+            Next
+            strJPFax = strJPFax & "│"
+            For i = 1 To Len(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax3").ToString)
+                strJPFax = strJPFax & Mid("〇一二三四五六七八九", CInt(Mid(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Fax3").ToString, i, 1)) + 1, 1)
+            Next
+            JPTeraFax = strJPFax
+
+            For lngI = 1 To 7
+                Dim objOleDbCommandWareki As New System.Data.OleDb.OleDbCommand("SELECT MasterAnnai.* FROM MasterAnnai WHERE ID=" & lngI & "", objOleDbconnection)
+                Dim objOleDbDataAdapterWareki As New System.Data.OleDb.OleDbDataAdapter
+                Dim objDataSetWareki As New System.Data.DataSet
+                objOleDbDataAdapterWareki.SelectCommand = objOleDbCommandWareki
+                objOleDbDataAdapterWareki.Fill(objDataSetWareki, "MasterAnnai")
+
+                strI = lngI.ToString
+                Select Case strI
+                    Case "1"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\A4MadoAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                    Case "2"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\A4TateAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                    Case "3"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\B5Annai.xml", System.Data.XmlWriteMode.WriteSchema)
+                    Case "4"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\HagakiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                    Case "5"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\ChuuinNenki.xml", System.Data.XmlWriteMode.WriteSchema)
+                    Case "6"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\EidaiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                    Case "7"
+                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\BelieverAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                End Select
+                objDataSetWareki.Tables("MasterAnnai").DefaultView.RowFilter = ""
+            Next lngI
+            SARASoftName = 0
+            MSummary = False
+
+            KaikeiHouseNo = ""
+            KaikeiSetainushi = ""
+
+        Catch ex As Exception
+            MsgBox("データベースが異常です。sara2004.INIファイルを確認してください")
+
+        Finally
+            If Not (objOleDbconnection Is Nothing) Then
+                objOleDbconnection.Close()
+            End If
+        End Try
+
+    End Function
+
+
+    Public Sub ShutDown()
+
+    End Sub
+
+    Public Function LookupItem(ByRef ctl As Object, ByRef sItem As String, Optional ByRef lFlag As Boolean = False) As Integer
+
+        Dim lFindExact As Boolean
+
+
+        If IsNothing(lFlag) Then
+            lFindExact = False
+        Else
+            lFindExact = lFlag
+        End If
+
+        LookupItem = -1
+
+        Select Case TypeName(ctl)
+            Case "ComboBox"
+                If lFindExact Then
+                    LookupItem = SendMessagebyString(ctl.hWnd, CB_FINDSTRINGEXACT, -1, sItem)
+                Else
+                    LookupItem = SendMessagebyString(ctl.hWnd, CB_FINDSTRING, -1, sItem)
+                End If
+
+            Case "ListBox"
+                If lFindExact Then
+                    LookupItem = SendMessagebyString(ctl.hWnd, LB_FINDSTRINGEXACT, -1, sItem)
+                Else
+                    LookupItem = SendMessagebyString(ctl.hWnd, LB_FINDSTRING, -1, sItem)
+                End If
+        End Select
+
+    End Function
+
+
+    Public Sub CheckRegistForm()
+        '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
+        '機能     :レジストリが無い場合書き込み
+        '入力     : なし
+        '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
+        Dim reg As Microsoft.Win32.RegistryKey
+
+        reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\FORMSTYLE", False)
+        If reg Is Nothing Then
+            Call FORMSTYLE(CStr(0))
+        End If
+
+    End Sub
+
+
+    Public Sub CheckRegistNenE()
+        '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
+        '機能     :レジストリが無い場合書き込み
+        '入力     : なし
+        '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
+        Dim reg As Microsoft.Win32.RegistryKey
+
+        reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\NenE", False)
+        If reg Is Nothing Then
+            Call SetNenE(CStr(0))
+        End If
+
+    End Sub
+
+    Public Sub SetPasswd(ByVal Password As String)
+        '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
+        '                                                             SetPasswd
+        '機能     :レジストリ c:PWD にパスワードを記録する
+        '入力     : パスワード(ByVal Password As String)
+        '
+        '出力     : なし
+        '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
+        Dim reg As Microsoft.Win32.RegistryKey
+
+        reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\PWD")
+        reg.SetValue("string", Password)
+        reg.Close()
+
+        MsgBox("パスワードを設定しました。", MsgBoxStyle.OKOnly, "沙羅.NET 起動パスワードの設定")
+
+    End Sub
+
+    Public Sub FORMSTYLE(ByVal Number As String)
+        Dim reg As Microsoft.Win32.RegistryKey
+
+        reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\FORMSTYLE")
+        reg.SetValue("string", Number)
+    End Sub
+
+    Public Sub SetNenE(ByVal Number As String)
+        Dim reg As Microsoft.Win32.RegistryKey
+
+        reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\NenE")
+        reg.SetValue("string", Number)
+    End Sub
+
+    Public Function CheckPasswd(ByVal Password As String) As Object
+
+        Dim PWD As String
+        Dim Reg As Microsoft.Win32.RegistryKey
+        Reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\PWD", False)
+
+        PWD = Reg.GetValue("string")
+
+        If PWD = Password Then
+            CheckPasswd = True
+        Else
+            CheckPasswd = False
+        End If
+
+    End Function
+
+    Public Sub ChangeNenE()
+
+        Dim Reg As Microsoft.Win32.RegistryKey
+        Dim sNenE As String
+
+        Reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\NenE")
+
+        sNenE = Reg.GetValue("string")
+
+        If sNenE = "1" Then
+
+            NName1 = Replace(NName1, "忌", "会")
+            NName3 = Replace(NName3, "忌", "会")
+            NName7 = Replace(NName7, "忌", "会")
+            NName13 = Replace(NName13, "忌", "会")
+            NName17 = Replace(NName17, "忌", "会")
+            NName23 = Replace(NName23, "忌", "会")
+            NName25 = Replace(NName25, "忌", "会")
+            NName27 = Replace(NName27, "忌", "会")
+            NName33 = Replace(NName33, "忌", "会")
+            NName37 = Replace(NName37, "忌", "会")
+            NName43 = Replace(NName43, "忌", "会")
+            NName47 = Replace(NName47, "忌", "会")
+            NName50 = Replace(NName50, "忌", "会")
+            NName70 = Replace(NName70, "忌", "会")
+
+        End If
+
+
+
+    End Sub
+End Module
