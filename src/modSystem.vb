@@ -15,6 +15,55 @@ Public Module modSystem
     Public strAppTitle As String
     Public strAppVer As String
 
+    '共有の接続とパス
+    Public objOleDbconnection As OleDbConnection
+    Public GOleDbconnection As OleDbConnection
+    Public AtenaOleDbconnection As OleDbConnection
+    Public MiraiOleDbconnection As OleDbConnection
+    Public ZOleDbconnection As OleDbConnection
+    Public HOleDbconnection As OleDbConnection
+    Public KOleDbconnection As OleDbConnection
+    Public KOleDbCon As String
+    Public CSVAddress As String
+    Public MSummary As Boolean
+
+    '起動中のソフト(0 はどれでもない)
+    Public Enum EnumSoftList
+        GenzaiSystem = 1
+        Zaisan = 2
+        Bochikazari = 3
+    End Enum
+    Public SARASoftName As EnumSoftList
+
+    '寺院情報
+    Public TeraPost As String
+    Public TeraAddress As String
+    Public Sangou As String
+    Public CultShuuha As String
+    Public TeraTel As String
+    Public TeraFax As String
+    Public SakuJyuushoku As String
+    Public JPTeraTel As String
+    Public JPTeraFax As String
+    Public KaikeiHouseNo As String
+    Public KaikeiSetainushi As String
+
+    '年忌の名称
+    Public NName1 As String = "一周忌"
+    Public NName3 As String = "三回忌"
+    Public NName7 As String = "七回忌"
+    Public NName13 As String = "十三回忌"
+    Public NName17 As String = "十七回忌"
+    Public NName23 As String = "二十三回忌"
+    Public NName25 As String = "二十五回忌"
+    Public NName27 As String = "二十七回忌"
+    Public NName33 As String = "三十三回忌"
+    Public NName37 As String = "三十七回忌"
+    Public NName43 As String = "四十三回忌"
+    Public NName47 As String = "四十七回忌"
+    Public NName50 As String = "五十回忌"
+    Public NName70 As String = "七十回忌"
+
     '定数宣言
     Public Const LB_FINDSTRING As Short = 399
     Public Const LB_FINDSTRINGEXACT As Short = 418
@@ -25,126 +74,126 @@ Public Module modSystem
 
         'SaraBackUpData をコピー
         'Atena
-        If File.Exists("C:\SARA2004\Atena.mdb") = False Then
+        If File.Exists("C:/SARA2004/Atena.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\Atena.mdb", "C:\SARA2004\Atena.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/Atena.mdb", "C:/SARA2004/Atena.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("Atena.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Chizu
-        If File.Exists("C:\SARA2004\chizu.mdb") = False Then
+        If File.Exists("C:/SARA2004/chizu.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\chizu.mdb", "C:\SARA2004\chizu.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/chizu.mdb", "C:/SARA2004/chizu.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("chizu.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Genzai2004
-        If File.Exists("C:\SARA2004\Genzai2004.mdb") = False Then
+        If File.Exists("C:/SARA2004/Genzai2004.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\Genzai2004.mdb", "C:\SARA2004\Genzai2004.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/Genzai2004.mdb", "C:/SARA2004/Genzai2004.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("Genzai2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Houdic2004
-        If File.Exists("C:\SARA2004\houdic2004.mdb") = False Then
+        If File.Exists("C:/SARA2004/houdic2004.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\houdic2004.mdb", "C:\SARA2004\houdic2004.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/houdic2004.mdb", "C:/SARA2004/houdic2004.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("houdic2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'IE
-        If File.Exists("C:\SARA2004\IE.mdb") = False Then
+        If File.Exists("C:/SARA2004/IE.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\IE.mdb", "C:\SARA2004\IE.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/IE.mdb", "C:/SARA2004/IE.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("IE.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Mirai
-        If File.Exists("C:\SARA2004\Mirai.mdb") = False Then
+        If File.Exists("C:/SARA2004/Mirai.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\Mirai.mdb", "C:\SARA2004\Mirai.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/Mirai.mdb", "C:/SARA2004/Mirai.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("Mirai.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Sara2004
-        If File.Exists("C:\SARA2004\SARA2004.mdb") = False Then
+        If File.Exists("C:/SARA2004/SARA2004.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\SARA2004.mdb", "C:\SARA2004\SARA2004.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/SARA2004.mdb", "C:/SARA2004/SARA2004.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("SARA2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'SaraKeiri
-        If File.Exists("C:\SARA2004\SARAKEIRI.mdb") = False Then
+        If File.Exists("C:/SARA2004/SARAKEIRI.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\SARAKEIRI.mdb", "C:\SARA2004\SARAKEIRI.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/SARAKEIRI.mdb", "C:/SARA2004/SARAKEIRI.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("SARAKEIRI.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'SaraKeiriA
-        If File.Exists("C:\SARA2004\SaraKeiriA.mdb") = False Then
+        If File.Exists("C:/SARA2004/SaraKeiriA.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\SaraKeiriA.mdb", "C:\SARA2004\SaraKeiriA.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/SaraKeiriA.mdb", "C:/SARA2004/SaraKeiriA.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("SaraKeiriA.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'SaraKeiriB
-        If File.Exists("C:\SARA2004\SaraKeiriB.mdb") = False Then
+        If File.Exists("C:/SARA2004/SaraKeiriB.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\SaraKeiriB.mdb", "C:\SARA2004\SaraKeiriB.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/SaraKeiriB.mdb", "C:/SARA2004/SaraKeiriB.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("SaraKeiriB.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Sqldata
-        If File.Exists("C:\SARA2004\Sqldata.mdb") = False Then
+        If File.Exists("C:/SARA2004/Sqldata.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\Sqldata.mdb", "C:\SARA2004\Sqldata.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/Sqldata.mdb", "C:/SARA2004/Sqldata.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("Sqldata.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Zaisan
-        If File.Exists("C:\SARA2004\Zaisan.mdb") = False Then
+        If File.Exists("C:/SARA2004/Zaisan.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\Zaisan.mdb", "C:\SARA2004\Zaisan.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/Zaisan.mdb", "C:/SARA2004/Zaisan.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("Zaisan.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'Sara
-        If File.Exists("C:\SARA2004\sara.mdb") = False Then
+        If File.Exists("C:/SARA2004/sara.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\sara.mdb", "C:\SARA2004\sara.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/sara.mdb", "C:/SARA2004/sara.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("sara.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
         'csv
-        If File.Exists("C:\SARA2004\csv.mdb") = False Then
+        If File.Exists("C:/SARA2004/csv.mdb") = False Then
             Try
-                File.Copy("C:\SARA2004\SaraBackUpData\csv.mdb", "C:\SARA2004\csv.mdb", True)
+                File.Copy("C:/SARA2004/SaraBackUpData/csv.mdb", "C:/SARA2004/csv.mdb", True)
             Catch ex As Exception
                 MessageBox.Show("csv.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
@@ -178,10 +227,10 @@ Public Module modSystem
             Dim objDataSet As New System.Data.DataSet
             objOleDbDataAdapter.SelectCommand = objOleDbCommand
             objOleDbDataAdapter.Fill(objDataSet, "MasterUserEntry")
-            If System.IO.Directory.Exists(GetAppPath() & "\bin\Reports\") = False Then
-                MkDir(GetAppPath() & "\bin\Reports\")
+            If System.IO.Directory.Exists(GetAppPath() & "/bin/Reports/") = False Then
+                MkDir(GetAppPath() & "/bin/Reports/")
             End If
-            objDataSet.WriteXml(GetAppPath() & "\bin\Reports\UserList.xml", System.Data.XmlWriteMode.WriteSchema)
+            objDataSet.WriteXml(GetAppPath() & "/bin/Reports/UserList.xml", System.Data.XmlWriteMode.WriteSchema)
 
             TeraPost = objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("PostalCode").ToString
             TeraAddress = StrConv(objDataSet.Tables("MasterUserEntry").DefaultView.Item(0).Item("Address1").ToString, VbStrConv.Wide, 0)
@@ -230,19 +279,19 @@ Public Module modSystem
                 strI = lngI.ToString
                 Select Case strI
                     Case "1"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\A4MadoAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/A4MadoAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
                     Case "2"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\A4TateAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/A4TateAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
                     Case "3"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\B5Annai.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/B5Annai.xml", System.Data.XmlWriteMode.WriteSchema)
                     Case "4"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\HagakiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/HagakiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
                     Case "5"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\ChuuinNenki.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/ChuuinNenki.xml", System.Data.XmlWriteMode.WriteSchema)
                     Case "6"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\EidaiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/EidaiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
                     Case "7"
-                        objDataSetWareki.WriteXml(GetAppPath() & "\bin\Reports\BelieverAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
+                        objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/BelieverAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
                 End Select
                 objDataSetWareki.Tables("MasterAnnai").DefaultView.RowFilter = ""
             Next lngI
