@@ -333,16 +333,16 @@ Public Module modSystem
         Select Case TypeName(ctl)
             Case "ComboBox"
                 If lFindExact Then
-                    LookupItem = SendMessagebyString(ctl.hWnd, CB_FINDSTRINGEXACT, -1, sItem)
+                    LookupItem = SendMessagebyString(ctl.Handle.ToInt32, CB_FINDSTRINGEXACT, -1, sItem)
                 Else
-                    LookupItem = SendMessagebyString(ctl.hWnd, CB_FINDSTRING, -1, sItem)
+                    LookupItem = SendMessagebyString(ctl.Handle.ToInt32, CB_FINDSTRING, -1, sItem)
                 End If
 
             Case "ListBox"
                 If lFindExact Then
-                    LookupItem = SendMessagebyString(ctl.hWnd, LB_FINDSTRINGEXACT, -1, sItem)
+                    LookupItem = SendMessagebyString(ctl.Handle.ToInt32, LB_FINDSTRINGEXACT, -1, sItem)
                 Else
-                    LookupItem = SendMessagebyString(ctl.hWnd, LB_FINDSTRING, -1, sItem)
+                    LookupItem = SendMessagebyString(ctl.Handle.ToInt32, LB_FINDSTRING, -1, sItem)
                 End If
         End Select
 
