@@ -58,7 +58,9 @@ Public Class DatabaseTests
         Assert.Equal("chizu", Del("Chizu", "T"))
         SARASoftName = 0
         Assert.Equal("chizu", Ins("Chizu", "T"))
+        Assert.Equal("IE", Ins("IE", "T"))
         Assert.Equal("IE", Upd("IE", "T"))
+        Assert.Equal("IE", Del("IE", "T"))
         Assert.Equal("SARAKEIRI", Ins("Sara", "Company"))
         Assert.Equal("SARAKEIRI", Upd("Sara", "MasterYakusou"))
         Assert.Equal("Sqldata", Ins("Sara", "SqlList"))
