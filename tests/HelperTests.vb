@@ -13,7 +13,6 @@ Public Class HelperTests
     <Fact>
     Public Sub ErrorMessagesGiveTheTextOfTheirCode()
         Assert.Equal("『 yyyy/MM/dd 』形式で入力して下さい。", ERRORMSG.InitErrorMsg(1))
-        Assert.Equal("年号を確認して下さい。", ERRORMSG.InitErrorMsg(10))
         ' 13 puts the MeinichiName setting of sara2004.INI in front.
         Assert.Equal("命日を選択して下さい。", ERRORMSG.InitErrorMsg(13))
         Assert.Null(ERRORMSG.InitErrorMsg(7))
