@@ -39,6 +39,8 @@ Public Class Form1
                 intFirstYear = 1926
             Case "平成"
                 intFirstYear = 1989
+            Case "令和"
+                intFirstYear = 2019
             Case Else
                 MessageBox.Show(ERRORMSG.InitErrorMsg(10), "和暦", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub

@@ -58,6 +58,8 @@ Public Class ProgramTests
             Assert.Equal("大正1年", Convert("1912/07/30"))
             Assert.Equal("昭和64年", Convert("1989/01/07"))
             Assert.Equal("平成2年", Convert("1990/01/01"))
+            Assert.Equal("平成31年", Convert("2019/04/30"))
+            Assert.Equal("令和1年", Convert("2019/05/01"))
             Assert.Equal(ERRORMSG.InitErrorMsg(1), Convert("1990-01-01"))
             Assert.Equal(ERRORMSG.InitErrorMsg(10), Convert("1868/10/22"))
         End Using
