@@ -34,6 +34,8 @@ Public Class CommandDataSet
                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("SqldataFileName") & ";")
                     Case "otoba"
                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("otobaFileName") & ";")
+                    Case "IE"
+                        OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("IEFileName") & ";")
                     Case "csv"
                         ' This is the only case that reads its path from CSVAddress instead of the
                         ' ini values.
@@ -126,8 +128,6 @@ Public Class CommandDataSet
         Dim ds As DataSet
         Dim ex As Exception
 
-        ' Unlike the insert helper, this routing has no Bochikazari, otoba or SqlList case. Those
-        ' reach the Case Else paths instead.
         Select Case SARASoftName
             Case EnumSoftList.GenzaiSystem
                 Select Case MDBName
@@ -141,11 +141,17 @@ Public Class CommandDataSet
                         oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("ChizuFileName") & ";")
                     Case "Sql"
                         oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("SqldataFileName") & ";")
+                    Case "otoba"
+                        oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("otobaFileName") & ";")
+                    Case "IE"
+                        oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("IEFileName") & ";")
                     Case Else
                         oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("SaraFileName") & ";")
                 End Select
             Case EnumSoftList.Zaisan
                 oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("ZaisanFileName") & ";")
+            Case EnumSoftList.Bochikazari
+                oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("BochiFileName") & ";")
             Case Else
                 Select Case MDBName
 
@@ -163,6 +169,8 @@ Public Class CommandDataSet
                                     Case "Company", "Yakusou", _
                                          "MasterYakusou", "MasterCompany"
                                         oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("KeiriFileName") & ";")
+                                    Case "SqlList"
+                                        oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("SqldataFileName") & ";")
                                     Case Else
                                         oleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + KOleDbCon + ";")
                                 End Select
@@ -227,8 +235,6 @@ Public Class CommandDataSet
                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("SqldataFileName") & ";")
                     Case "otoba"
                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("otobaFileName") & ";")
-                    ' Under GenzaiSystem only the delete helper gives IE its own file. The insert
-                    ' and update helpers send IE to the Sara file.
                     Case "IE"
                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("IEFileName") & ";")
                     Case Else
@@ -236,6 +242,8 @@ Public Class CommandDataSet
                 End Select
             Case EnumSoftList.Zaisan
                 OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("ZaisanFileName") & ";")
+            Case EnumSoftList.Bochikazari
+                OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("BochiFileName") & ";")
             Case Else
                 Select Case MDBName
                     Case "Chizu"
@@ -252,6 +260,8 @@ Public Class CommandDataSet
                                     Case "Company", "Yakusou", _
                                          "MasterYakusou", "MasterCompany"
                                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("KeiriFileName") & ";")
+                                    Case "SqlList"
+                                        OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & IniSara_InitialValues("SqldataFileName") & ";")
                                     Case Else
                                         OleDbCon = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + KOleDbCon + ";")
                                 End Select

@@ -43,9 +43,10 @@ Public Class DatabaseTests
         Assert.Equal("Genzai2004", Ins("Genzai", "T"))
         Assert.Equal("otoba", Ins("otoba", "T"))
         Assert.Equal("csv", Ins("csv", "T"))
-        Assert.Equal("SARA2004", Ins("IE", "T"))
+        Assert.Equal("IE", Ins("IE", "T"))
         Assert.Equal("Atena", Upd("Atena", "T"))
-        Assert.Equal("SARA2004", Upd("otoba", "T"))
+        Assert.Equal("otoba", Upd("otoba", "T"))
+        Assert.Equal("IE", Upd("IE", "T"))
         Assert.Equal("Sqldata", Del("Sql", "T"))
         Assert.Equal("IE", Del("IE", "T"))
         SARASoftName = EnumSoftList.Zaisan
@@ -54,8 +55,8 @@ Public Class DatabaseTests
         Assert.Equal("Zaisan", Del("Genzai", "T"))
         SARASoftName = EnumSoftList.Bochikazari
         Assert.Equal("Bochi", Ins("Chizu", "T"))
-        Assert.Equal("chizu", Upd("Chizu", "T"))
-        Assert.Equal("chizu", Del("Chizu", "T"))
+        Assert.Equal("Bochi", Upd("Chizu", "T"))
+        Assert.Equal("Bochi", Del("Chizu", "T"))
         SARASoftName = 0
         Assert.Equal("chizu", Ins("Chizu", "T"))
         Assert.Equal("IE", Ins("IE", "T"))
@@ -64,7 +65,8 @@ Public Class DatabaseTests
         Assert.Equal("SARAKEIRI", Ins("Sara", "Company"))
         Assert.Equal("SARAKEIRI", Upd("Sara", "MasterYakusou"))
         Assert.Equal("Sqldata", Ins("Sara", "SqlList"))
-        Assert.Equal("SaraKeiriA", Upd("Sara", "SqlList"))
+        Assert.Equal("Sqldata", Upd("Sara", "SqlList"))
+        Assert.Equal("Sqldata", Del("Sara", "SqlList"))
         Assert.Equal("SaraKeiriA", Del("Sara", "T"))
         MSummary = True
         Assert.Equal("SARA2004", Ins("IE", "Company"))
