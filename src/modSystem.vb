@@ -381,15 +381,19 @@ Public Module modSystem
     Public Sub SetPasswd(ByVal Password As String)
         '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
         '                                                             SetPasswd
-        '機能     :レジストリ c:PWD にパスワードを記録する
+        '機能     :レジストリ c:PWD にパスワードのハッシュ(ソルト付き)を記録する
         '入力     : パスワード(ByVal Password As String)
         '
         '出力     : なし
         '－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－－
         Dim reg As Microsoft.Win32.RegistryKey
+        Dim bytSalt(15) As Byte
 
+        Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(bytSalt)
+        End Using
         reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\PWD")
-        reg.SetValue("string", Password)
+        reg.SetValue("string", Convert.ToBase64String(bytSalt) & ":" & PasswdHash(Password, bytSalt))
         reg.Close()
 
         MsgBox("パスワードを設定しました。", MsgBoxStyle.OKOnly, "沙羅.NET 起動パスワードの設定")
@@ -401,6 +405,7 @@ Public Module modSystem
 
         reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\FORMSTYLE")
         reg.SetValue("string", Number)
+        reg.Close()
     End Sub
 
     Public Sub SetNenE(ByVal Number As String)
@@ -408,6 +413,7 @@ Public Module modSystem
 
         reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\NenE")
         reg.SetValue("string", Number)
+        reg.Close()
     End Sub
 
     Public Function CheckPasswd(ByVal Password As String) As Object
@@ -417,13 +423,22 @@ Public Module modSystem
         Reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\PWD", False)
 
         PWD = Reg.GetValue("string")
+        Reg.Close()
 
-        If PWD = Password Then
+        '記録は「ソルト:ハッシュ」
+        Dim strParts() As String = Split(PWD, ":")
+        If strParts.Length = 2 AndAlso PasswdHash(Password, Convert.FromBase64String(strParts(0))) = strParts(1) Then
             CheckPasswd = True
         Else
             CheckPasswd = False
         End If
 
+    End Function
+
+    Private Function PasswdHash(ByVal Password As String, ByVal Salt() As Byte) As String
+        Using kdf As New System.Security.Cryptography.Rfc2898DeriveBytes(Password, Salt, 100000, System.Security.Cryptography.HashAlgorithmName.SHA256)
+            Return Convert.ToBase64String(kdf.GetBytes(32))
+        End Using
     End Function
 
     Public Sub ChangeNenE()
@@ -434,6 +449,7 @@ Public Module modSystem
         Reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\Rhizome\Sara\NenE")
 
         sNenE = Reg.GetValue("string")
+        Reg.Close()
 
         If sNenE = "1" Then
 

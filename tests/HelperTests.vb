@@ -79,6 +79,8 @@ Public Class HelperTests
     <Fact>
     Public Sub PasswordIsSetThenChecked()
         Assert.Equal("パスワードを設定しました。", Answer(Sub() SetPasswd("hasu")))
+        ' The registry keeps no plain text of it.
+        Assert.DoesNotContain("hasu", Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\PWD").GetValue("string"))
         Assert.True(CheckPasswd("hasu"))
         Assert.False(CheckPasswd("HASU"))
     End Sub
