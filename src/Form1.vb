@@ -50,7 +50,7 @@ Public Class Form1
 
     Private Sub btnPrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnPrint.Click
         Dim prtForm As New PrintForm
-        prtForm.a(Me)
+        prtForm.Print(Me)
     End Sub
 
 End Class

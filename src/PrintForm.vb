@@ -12,7 +12,7 @@ Friend Class PrintForm
     ''' Prints at once to the default printer with no dialog. The capture runs first because the
     ''' PrintPage handler reads memoryImage.
     ''' </summary>
-    Public Sub a(ByVal frm As System.Windows.Forms.Form)
+    Public Sub Print(ByVal frm As System.Windows.Forms.Form)
         CaptureScreen(frm)
         Dim printDoc As New PrintDocument()
         AddHandler printDoc.PrintPage, AddressOf PrintDocument1_PrintPage
