@@ -78,7 +78,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/Atena.mdb", "C:/SARA2004/Atena.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("Atena.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Atena.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -87,7 +87,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/chizu.mdb", "C:/SARA2004/chizu.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("chizu.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("chizu.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -96,7 +96,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/Genzai2004.mdb", "C:/SARA2004/Genzai2004.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("Genzai2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Genzai2004.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -105,7 +105,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/houdic2004.mdb", "C:/SARA2004/houdic2004.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("houdic2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("houdic2004.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -114,7 +114,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/IE.mdb", "C:/SARA2004/IE.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("IE.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("IE.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -123,7 +123,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/Mirai.mdb", "C:/SARA2004/Mirai.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("Mirai.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Mirai.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -132,7 +132,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/SARA2004.mdb", "C:/SARA2004/SARA2004.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("SARA2004.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("SARA2004.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -141,7 +141,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/SARAKEIRI.mdb", "C:/SARA2004/SARAKEIRI.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("SARAKEIRI.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("SARAKEIRI.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -150,7 +150,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/SaraKeiriA.mdb", "C:/SARA2004/SaraKeiriA.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("SaraKeiriA.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("SaraKeiriA.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -159,7 +159,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/SaraKeiriB.mdb", "C:/SARA2004/SaraKeiriB.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("SaraKeiriB.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("SaraKeiriB.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -168,7 +168,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/Sqldata.mdb", "C:/SARA2004/Sqldata.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("Sqldata.mdb" & ERRORMSG.InitErrorMsg(14).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Sqldata.mdb" & ERRORMSG.InitErrorMsg(14), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -177,7 +177,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/Zaisan.mdb", "C:/SARA2004/Zaisan.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("Zaisan.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("Zaisan.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -186,7 +186,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/sara.mdb", "C:/SARA2004/sara.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("sara.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("sara.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -195,7 +195,7 @@ Public Module modSystem
             Try
                 File.Copy("C:/SARA2004/SaraBackUpData/csv.mdb", "C:/SARA2004/csv.mdb", True)
             Catch ex As Exception
-                MessageBox.Show("csv.mdb" & ERRORMSG.InitErrorMsg(15).ToString, "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("csv.mdb" & ERRORMSG.InitErrorMsg(15), "データインストール", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End
             End Try
         End If
@@ -207,15 +207,13 @@ Public Module modSystem
         Call INIFileRead()
 
         '起動ウィンドウ
-        Dim frm As Object = New Form1
-        Application.Run(frm)
+        Application.Run(New Form1)
 
     End Sub
 
     Public Function INIFileRead()
 
         Dim lngI As Long
-        Dim strI As String
         Dim i As Integer
         Dim strJPTel As String
         Dim strJPFax As String
@@ -276,21 +274,20 @@ Public Module modSystem
                 objOleDbDataAdapterWareki.SelectCommand = objOleDbCommandWareki
                 objOleDbDataAdapterWareki.Fill(objDataSetWareki, "MasterAnnai")
 
-                strI = lngI.ToString
-                Select Case strI
-                    Case "1"
+                Select Case lngI
+                    Case 1
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/A4MadoAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
-                    Case "2"
+                    Case 2
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/A4TateAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
-                    Case "3"
+                    Case 3
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/B5Annai.xml", System.Data.XmlWriteMode.WriteSchema)
-                    Case "4"
+                    Case 4
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/HagakiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
-                    Case "5"
+                    Case 5
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/ChuuinNenki.xml", System.Data.XmlWriteMode.WriteSchema)
-                    Case "6"
+                    Case 6
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/EidaiAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
-                    Case "7"
+                    Case 7
                         objDataSetWareki.WriteXml(GetAppPath() & "/bin/Reports/BelieverAnnai.xml", System.Data.XmlWriteMode.WriteSchema)
                 End Select
                 objDataSetWareki.Tables("MasterAnnai").DefaultView.RowFilter = ""
@@ -358,7 +355,7 @@ Public Module modSystem
 
         reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\FORMSTYLE", False)
         If reg Is Nothing Then
-            Call FORMSTYLE(CStr(0))
+            Call FORMSTYLE("0")
         End If
 
     End Sub
@@ -373,7 +370,7 @@ Public Module modSystem
 
         reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\Rhizome\Sara\NenE", False)
         If reg Is Nothing Then
-            Call SetNenE(CStr(0))
+            Call SetNenE("0")
         End If
 
     End Sub
